@@ -322,6 +322,8 @@ Partial Public Class Form1
         Dim ar As Integer
 
         c0 = 1 - xc1 - xc2
+        ' Cleared on every call because the contributions below are added with +=.
+        ReDim cpatt012(0 To q)
 
         ' Each variant is placed shifted by the number of hydrogens added to its composition:
         ' cpatt2 at k+2, cpatt1 at k+1, cpatt0 unshifted. c0 weights the base pattern.

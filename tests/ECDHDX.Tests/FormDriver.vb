@@ -26,6 +26,27 @@ Module FormDriver
         Return target
     End Function
 
+    ''' <summary>
+    ''' Opens the window, loads data/seq.txt and the named mass list 1, and predicts c,z ions of
+    ''' charges 1 to 2 over the list's m/z range.
+    ''' </summary>
+    Function Predicted(massList1 As String) As Form1
+        Dim f = Open()
+        ClickOpen(f.Button1, Copy("seq.txt"))
+        ClickOpen(f.Button2, Copy(massList1))
+        f.ComboBox3.Text = "2"
+        f.Button5.PerformClick()
+        Return f
+    End Function
+
+    ''' <summary>Selects the first ListBox4 row that starts with the text.</summary>
+    Sub SelectRow(f As Form1, start As String)
+        For i = 0 To f.ListBox4.Items.Count - 1
+            If f.ListBox4.Items(i).ToString().StartsWith(start) Then f.ListBox4.SelectedIndex = i : Return
+        Next
+        Throw New ArgumentException("no row " & start)
+    End Sub
+
     Private Function Find(parent As Control, match As Func(Of Control, Boolean)) As Control
         For Each child As Control In parent.Controls
             If match(child) Then Return child
