@@ -1,5 +1,4 @@
 Imports System.IO
-Imports ECD_HDX
 
 <Assembly: Xunit.CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -45,6 +44,17 @@ Module FormDriver
             If f.ListBox4.Items(i).ToString().StartsWith(start) Then f.ListBox4.SelectedIndex = i : Return
         Next
         Throw New ArgumentException("no row " & start)
+    End Sub
+
+    ' The colour of a pixel of the plot, the picture box that Form1_Load adds.
+    Function Pixel(f As Form1, x As Integer, y As Integer) As Integer
+        Return CType(f.Controls.OfType(Of PictureBox)().Single().Image, Bitmap).GetPixel(x, y).ToArgb()
+    End Function
+
+    ' A mouse drag on the plot, through the handlers that Form1_Load attaches to it.
+    Sub Drag(f As Form1, button As MouseButtons, x1 As Integer, y1 As Integer, x2 As Integer, y2 As Integer)
+        f.pb_MouseDown(Nothing, New MouseEventArgs(button, 1, x1, y1, 0))
+        f.pb_MouseUp(Nothing, New MouseEventArgs(button, 1, x2, y2, 0))
     End Sub
 
     Private Function Find(parent As Control, match As Func(Of Control, Boolean)) As Control
