@@ -207,6 +207,10 @@ Partial Public Class Form1
         g.DrawString(drs3, df, Brushes.Black, maxw - 20 + ltx, maxh + lty3)
 
         pb.Image = bm
+        ' The HDX locates reload the plot from ms, so the newly drawn spectra are saved there too.
+        ms.Dispose()
+        ms = New IO.MemoryStream
+        bm.Save(ms, System.Drawing.Imaging.ImageFormat.Png)
 
     End Sub
 

@@ -35,6 +35,19 @@ Public Class HdxTests
     End Sub
 
     <Fact>
+    Sub LocateHdx2_AfterLoadingList2_KeepsItsSpectrumUnderThePattern()
+        Dim f = Predicted("list1.txt")
+        SelectRow(f, "c 8 1+ ")
+        f.NumericUpDown1.Value = 3
+        ClickOpen(f.Button3, Copy("list2.txt"))
+        f.Button8.PerformClick()
+        Assert.Equal({"1.0000  3"}, f.ListBox7.Items.Cast(Of String)())
+        Assert.Contains(Enumerable.Range(101, 999), Function(x) Pixel(f, x, 627) = Color.Black.ToArgb())
+        Assert.Equal(Color.Red.ToArgb(), Pixel(f, 576, 600))
+        f.Close()
+    End Sub
+
+    <Fact>
     Sub AutoHdx_TriesEachCountDownToOneAndKeepsTheBest()
         Dim f = Located("c 8 1+ ")
         Assert.Equal(18, f.NumericUpDown1.Value)
