@@ -244,7 +244,8 @@ Partial Public Class Form1
             End If
         Next
 
-        For i = istart To nm2
+        istop = nm2
+        For i = istart To nm2 - 1
             If mpatt(q) < m2(i) Then
                 istop = i + 1
                 Exit For

@@ -294,9 +294,10 @@ Partial Public Class Form1
             End If
         Next i
         'stop
-        For i = istart To nm2
-            ' Stops one peak past the first above the last pattern peak. Likewise, istop is not
-            ' reset when nothing qualifies.
+        istop = nm2
+        For i = istart To nm2 - 1
+            ' Stops one peak past the first above the last pattern peak, at the list's last peak
+            ' at most.
             If mpatt(q) < m2(i) Then
                 istop = i + 1
                 Exit For

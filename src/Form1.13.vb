@@ -241,10 +241,11 @@ Partial Public Class Form1
 
         For i = 1 To nm3
             ' If no measured peak reaches the monoisotopic m/z, istart keeps its value from the
-            ' previous call. istop behaves the same way.
+            ' previous call.
             If m3(i) >= mimass / ch Then istart = i - 1 : Exit For
         Next
-        For i = istart To nm3
+        istop = nm3
+        For i = istart To nm3 - 1
             If mpatt(q) < m3(i) Then istop = i + 1 : Exit For
         Next
 

@@ -330,7 +330,8 @@ Partial Public Class Form1
                 Exit For
             End If
         Next
-        For i = istart To nm1
+        istop = nm1
+        For i = istart To nm1 - 1
             If mpatt(q) < m1(i) Then
                 istop = i + 1
                 Exit For

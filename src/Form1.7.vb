@@ -230,12 +230,13 @@ Partial Public Class Form1
             mpatt(k) = (mimass + (k - 1) * 1.0063) / ch
         Next
 
-        ' The window search assumes m1 is ascending. If nothing qualifies, istart and istop keep
-        ' their earlier values.
+        ' The window search assumes m1 is ascending. If nothing qualifies, istart keeps its earlier
+        ' value; istop ends at the list's last peak at most.
         For i = 1 To nm1
             If m1(i) >= mimass / ch Then istart = i - 1 : Exit For
         Next
-        For i = istart To nm1
+        istop = nm1
+        For i = istart To nm1 - 1
             If mpatt(q) < m1(i) Then istop = i + 1 : Exit For
         Next
 

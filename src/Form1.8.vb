@@ -182,14 +182,15 @@ Partial Public Class Form1
             mpatt(k) = (mimass + (k - 1) * 1.0063) / ch
         Next
         ' Assumes m1 is ascending. istart is one point before the first point at or above the
-        ' monoisotopic m/z, so it can be 0. If no point qualifies, istart and istop keep their
-        ' values from the previous call.
+        ' monoisotopic m/z, so it can be 0. If no point qualifies, istart keeps its value from the
+        ' previous call; istop ends at the list's last point at most.
         For i = 1 To nm1
             If m1(i) >= mimass / ch Then
                 istart = i - 1
                 Exit For
             End If
         Next
+        istop = nm1
         For i = istart To nm1
             If mpatt(q) < m1(i) Then
                 istop = i

@@ -99,6 +99,31 @@ Public Class HdxTests
                           "c 8 1+ 894.9585 1.0000 18 5 13 N 9", list3.Replace(".txt", "_HDXfragments.txt"))
     End Sub
 
+    <Fact>
+    Sub Locate_PatternAtTheEndOfTheMassList_ScoresItOnEachList()
+        Dim f = Predicted("list1.txt")
+        SelectRow(f, "c 8 1+ ")
+        ' List 1 ending with the c8 envelope, then with one more peak just past it.
+        For Each last In {New String() {}, New String() {"900.0000" & vbTab & "10.0"}}
+            ClickOpen(f.Button2, Trimmed("list1.txt", last))
+            f.Button7.PerformClick()
+            Assert.Equal("1.0000", f.TextBox2.Text)
+        Next
+        ClickOpen(f.Button3, Trimmed("list2.txt", {}))
+        f.NumericUpDown1.Value = 3
+        f.Button8.PerformClick()
+        Assert.Equal({"1.0000  3"}, f.ListBox7.Items.Cast(Of String)())
+        f.Close()
+    End Sub
+
+    ''' <summary>A copy of a data file without its last two peaks (the noise above every envelope), then the given lines.</summary>
+    Private Shared Function Trimmed(name As String, last As String()) As String
+        Dim target = Copy(name)
+        Dim lines = File.ReadAllLines(target)
+        File.WriteAllLines(target, lines.Take(lines.Length - 2).Concat(last))
+        Return target
+    End Function
+
     ''' <summary>
     ''' Adds the selected fragment (giving the row), saves the list beside its mass list, appends
     ''' it, clears it, loads the file back, and removes the first row.
