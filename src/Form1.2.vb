@@ -246,31 +246,34 @@ Partial Public Class Form1
         filename1 = fd.FileName
 
         FileOpen(1, filename1, OpenMode.Input)
-        nm1 = 0
-        Do Until EOF(1)
-            LineInput(1)
-            nm1 = nm1 + 1
-        Loop
-        ' Seek to byte 1 rewinds the file so the second pass reads the same lines the count loop
-        ' just skipped.
-        Seek(1, 1)
-        ' Arrays hold indices 0 to nm1; entries start at 1, so index 0 stays unused and an empty
-        ' file gives nm1 = 0 and no loop passes.
-        ReDim m1(nm1)
-        ReDim int1(nm1)
-        For i = 1 To nm1
-            line = LineInput(1)
-            ' Each line needs mass and intensity split by a tab. Val turns non-numeric text into
-            ' 0, and a line with no tab has no sl(1).
-            sl = Split(line, vbTab)
-            m1(i) = Val(sl(0))
-            int1(i) = Val(sl(1))
-            ListBox1.Items.Add(sl(0) + " " + sl(1))
+        Try
+            nm1 = 0
+            ' Only lines with a tab between mass and intensity are peaks; blank lines and lines
+            ' without a tab are skipped in both passes.
+            Do Until EOF(1)
+                If InStr(LineInput(1), vbTab) > 0 Then nm1 = nm1 + 1
+            Loop
+            ' Seek to byte 1 rewinds the file so the second pass reads the same lines the count
+            ' loop just skipped.
+            Seek(1, 1)
+            ' Arrays hold indices 0 to nm1; entries start at 1, so index 0 stays unused and an
+            ' empty file gives nm1 = 0 and no loop passes.
+            ReDim m1(nm1)
+            ReDim int1(nm1)
+            For i = 1 To nm1
+                Do : line = LineInput(1) : Loop Until InStr(line, vbTab) > 0
+                ' Mass and intensity are split by the tab. Val turns non-numeric text into 0.
+                sl = Split(line, vbTab)
+                m1(i) = Val(sl(0))
+                int1(i) = Val(sl(1))
+                ListBox1.Items.Add(sl(0) + " " + sl(1))
 
-        Next
+            Next
 
-
-        FileClose(1)
+        Finally
+            ' File number 1 is closed even when reading fails, so later loads can open it.
+            FileClose(1)
+        End Try
 
         drawms()
 
@@ -288,23 +291,25 @@ Partial Public Class Form1
         filename2 = fd.FileName
 
         FileOpen(1, filename2, OpenMode.Input)
-        nm2 = 0
-        Do Until EOF(1)
-            LineInput(1)
-            nm2 = nm2 + 1
-        Loop
-        Seek(1, 1)
-        ReDim m2(nm2)
-        ReDim int2(nm2)
-        For i = 1 To nm2
-            line = LineInput(1)
-            sl = Split(line, vbTab)
-            m2(i) = Val(sl(0))
-            int2(i) = Val(sl(1))
-            ListBox2.Items.Add(sl(0) + " " + sl(1))
+        Try
+            nm2 = 0
+            Do Until EOF(1)
+                If InStr(LineInput(1), vbTab) > 0 Then nm2 = nm2 + 1
+            Loop
+            Seek(1, 1)
+            ReDim m2(nm2)
+            ReDim int2(nm2)
+            For i = 1 To nm2
+                Do : line = LineInput(1) : Loop Until InStr(line, vbTab) > 0
+                sl = Split(line, vbTab)
+                m2(i) = Val(sl(0))
+                int2(i) = Val(sl(1))
+                ListBox2.Items.Add(sl(0) + " " + sl(1))
 
-        Next
-        FileClose(1)
+            Next
+        Finally
+            FileClose(1)
+        End Try
 
         drawms()
 
@@ -321,25 +326,27 @@ Partial Public Class Form1
         filename3 = fd.FileName
 
         FileOpen(1, filename3, OpenMode.Input)
-        nm3 = 0
-        Do Until EOF(1)
-            LineInput(1)
-            nm3 = nm3 + 1
-        Loop
-        Seek(1, 1)
-        ReDim m3(nm3)
-        ReDim int3(nm3)
+        Try
+            nm3 = 0
+            Do Until EOF(1)
+                If InStr(LineInput(1), vbTab) > 0 Then nm3 = nm3 + 1
+            Loop
+            Seek(1, 1)
+            ReDim m3(nm3)
+            ReDim int3(nm3)
 
 
-        For i = 1 To nm3
-            line = LineInput(1)
-            sl = Split(line, vbTab)
-            m3(i) = Val(sl(0))
-            int3(i) = Val(sl(1))
-            ListBox3.Items.Add(sl(0) + " " + sl(1))
+            For i = 1 To nm3
+                Do : line = LineInput(1) : Loop Until InStr(line, vbTab) > 0
+                sl = Split(line, vbTab)
+                m3(i) = Val(sl(0))
+                int3(i) = Val(sl(1))
+                ListBox3.Items.Add(sl(0) + " " + sl(1))
 
-        Next
-        FileClose(1)
+            Next
+        Finally
+            FileClose(1)
+        End Try
 
         drawms()
 

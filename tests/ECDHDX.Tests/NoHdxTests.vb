@@ -17,9 +17,15 @@ Public Class NoHdxTests
     <Fact>
     Sub LoadMassLists_ListsPeaksDrawsSpectraAndSetsMassRange()
         Dim f = Open()
-        ClickOpen(f.Button2, Copy("list1.txt"))
-        ClickOpen(f.Button3, Copy("list2.txt"))
-        ClickOpen(f.Button4, Copy("list3.txt"))
+        ' Each list ends with a blank line, and list 1 starts with a line without a tab: both are skipped.
+        Dim ended = Function(name As String, first As String)
+                        Dim target = Copy(name)
+                        File.WriteAllText(target, first & File.ReadAllText(target) & vbLf)
+                        Return target
+                    End Function
+        ClickOpen(f.Button2, ended("list1.txt", "m/z" & vbLf))
+        ClickOpen(f.Button3, ended("list2.txt", ""))
+        ClickOpen(f.Button4, ended("list3.txt", ""))
         Assert.Equal(25, f.ListBox1.Items.Count)
         Assert.Equal("447.2196 1000.0", f.ListBox1.Items(2))
         Assert.Equal(39, f.ListBox2.Items.Count)
