@@ -33,6 +33,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub Recalculate_R22()
         Dim c2, c3, rav, rmax As Double
+        Dim nmatch As Integer
         Dim n As Integer = ListBox2.SelectedItems.Count
         Dim r1(n), r2(n) As Double
         For i = 0 To n - 1
@@ -46,13 +47,15 @@ Partial Public Class Form1
                     If cpatt(k) > intcutoff Then
                         If r2(i) > rmax Then rmax = r2(i)
                         rav += r2(i)
+                        nmatch += 1
                     End If
                 End If
             Next
         Next
-        ' The mean is divided by n, the count of selected rows, then by rmax. This puts it on the
-        ' same 0-1 scale as r2/rmax. For example, peaks of 50 and 100 become 0.5 and 1.0.
-        rav /= n
+        ' The mean is divided by nmatch, the count of matched peaks as in the locate, then by
+        ' rmax. This puts it on the same 0-1 scale as r2/rmax. For example, peaks of 50 and 100
+        ' become 0.5 and 1.0.
+        rav /= nmatch
         rav /= rmax
         For k = p To q
             For i = 0 To n - 1
@@ -327,6 +330,7 @@ Partial Public Class Form1
     ''' </summary>
     Public Sub Recalculate_R23()
         Dim c2, c3, rav, rmax As Double
+        Dim nmatch As Integer
         Dim n As Integer = ListBox3.SelectedItems.Count
         Dim r1(n), r2(n) As Double
         For i = 0 To n - 1
@@ -340,11 +344,12 @@ Partial Public Class Form1
                     If cpatt(k) > intcutoff Then
                         If r2(i) > rmax Then rmax = r2(i)
                         rav += r2(i)
+                        nmatch += 1
                     End If
                 End If
             Next
         Next
-        rav /= n
+        rav /= nmatch
         rav /= rmax
         For k = p To q
             For i = 0 To n - 1

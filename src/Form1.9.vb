@@ -67,7 +67,7 @@ Partial Public Class Form1
 
     Public Sub Recalculate_R21()
         Dim r2e1, r2obs1, r2av1, cpatmax As Double
-        Dim nop As Integer
+        Dim nop, nmatch As Integer
         Dim mlist(), Ilist() As Double
 
         nop = ListBox1.SelectedItems.Count
@@ -90,14 +90,15 @@ Partial Public Class Form1
                             cpatmax = Ilist(i)
                         End If
                         r2av1 += Ilist(i)
+                        nmatch += 1
                     End If
                 End If
             Next
         Next
 
-        ' Mean of the normalised matched intensities, divided by all selected peaks rather than
-        ' matched ones. Example: peaks 50 and 100 matched, nop 2, gives 150 / 2 / 100 = 0.75.
-        r2av1 = r2av1 / nop / cpatmax
+        ' Mean of the normalised matched intensities, divided by the matched peaks as in
+        ' Locate_Fragment. Example: peaks 50 and 100 matched gives 150 / 2 / 100 = 0.75.
+        r2av1 = r2av1 / nmatch / cpatmax
 
         For k = p To q
             For i = 0 To nop - 1

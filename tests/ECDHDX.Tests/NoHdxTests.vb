@@ -199,19 +199,23 @@ Public Class NoHdxTests
         ClickOpen(f.Button4, Copy("list3.txt"))
         SelectRow(f, "c 8 1+ ")
         f.Button7.PerformClick()
-        ' Without the tallest peak (row 19) the other two are scaled to the 288 peak.
+        ' Without the tallest peak (row 19) the other two are scaled to the 288 peak; the noise
+        ' peak of row 0 matches no pattern peak and leaves the score as it is.
         f.ListBox1.SetSelected(19, False)
+        f.ListBox1.SetSelected(0, True)
         f.Button17.PerformClick()
         Assert.Equal("-0.1761", f.TextBox2.Text)
         ' A wrong exchange count gives a poor fit; recalculating the peaks it chose gives it again.
         f.NumericUpDown1.Value = 2
         f.Button8.PerformClick()
+        f.ListBox2.SetSelected(0, True)
         f.Button13.PerformClick()
         Assert.Equal(2, f.ListBox7.Items.Count)
         Assert.Equal(f.ListBox7.Items(0), f.ListBox7.Items(1))
         Assert.NotEqual("1.0000  2", f.ListBox7.Items(1))
         f.NumericUpDown2.Value = 4
         f.Button20.PerformClick()
+        f.ListBox3.SetSelected(0, True)
         f.Button14.PerformClick()
         Assert.Equal(2, f.ListBox8.Items.Count)
         Assert.Equal(f.ListBox8.Items(0), f.ListBox8.Items(1))
