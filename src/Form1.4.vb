@@ -112,9 +112,9 @@ Partial Public Class Form1
                     aar = Mid$(prs, i, 1)
                     c = c + aaravm(InStr(aars, aar) - 1)
                     cfrm = (c + h * (ch - 1)) / ch
-                    ' The running sum still includes a P residue; only the listing of a c ion
-                    ' ending in P is skipped.
-                    If aar <> "P" Then
+                    ' The N-Ca bond of a proline does not break, so a c ion whose next residue
+                    ' is P is not listed; the running sum goes on.
+                    If Mid$(prs, i + 1, 1) <> "P" Then
                         If cfrm > minfrm And cfrm < maxfrm Then
                             If i >= minfrl And i <= maxfrl Then
                                 line = "c" & Str(i) & Str(ch) & "+ " & Format(cfrm, "####.0000")

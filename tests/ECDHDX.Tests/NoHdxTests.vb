@@ -78,6 +78,14 @@ Public Class NoHdxTests
         f.Button5.PerformClick()
         Assert.Equal({"b 10 1+ 1101.1677", "b 11 1+ 1214.3282", "y 10 1+ 1159.2923", "y 11 1+ 1306.4701",
                       "b 10 2+ 551.0875", "b 11 2+ 607.6677", "y 10 2+ 580.1498", "y 11 2+ 653.7387"}, f.ListBox4.Items.Cast(Of String)())
+        ' No c ion ends just before the proline of ...HPETLEKF (residue 37): c 36 is not listed, c 37 is.
+        f.ComboBox1.Text = "c"
+        f.ComboBox2.Text = "3"
+        f.ComboBox3.Text = "3"
+        f.ComboBox12.Text = "36"
+        f.ComboBox13.Text = "37"
+        f.Button5.PerformClick()
+        Assert.Equal({"c 37 3+ 1353.2014"}, f.ListBox4.Items.Cast(Of String)())
         f.Close()
     End Sub
 
