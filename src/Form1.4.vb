@@ -207,7 +207,7 @@ Partial Public Class Form1
             End If
             ' Protein ions
             If it = "protein" Then
-                pr = h2Oav : tc = 0 : th = 2 + ch : tn = 0 : tox = 1 : ts = 0
+                pr = 19.0233 : tc = 0 : th = 2 + ch : tn = 0 : tox = 1 : ts = 0
                 For i = 1 To nf
                     aar = Mid$(prs, i, 1)
                     pr = pr + aaravm(InStr(aars, aar) - 1)

@@ -23,7 +23,7 @@ Public Class ErrorPathTests
         Dim f = Open()
         f.ComboBox1.Text = "protein"
         f.Button5.PerformClick()
-        Assert.Equal("p 153 6+ 2826.1120", f.ListBox4.Items(0))
+        Assert.Equal("p 153 6+ 2826.2762", f.ListBox4.Items(0))
         f.ListBox4.SelectedIndex = 0
         For Each box In {f.CheckBox2, f.CheckBox3}
             box.Checked = True
