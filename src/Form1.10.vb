@@ -276,11 +276,12 @@ Partial Public Class Form1
 
         Next
 
+        istart = nm2
         For i = 1 To nm2
             If m2(i) >= mimass / ch Then
 
                 ' One peak below the first pattern m/z is kept. If no peak reaches it, istart
-                ' keeps its value from the previous call.
+                ' stays at the list's last peak.
                 istart = i - 1
 
                 Exit For

@@ -237,6 +237,7 @@ Partial Public Class Form1
 
         ' istart is one peak before the first one at or above the monoisotopic m/z. This widens
         ' the search window by one peak.
+        istart = nm2
         For i = 1 To nm2
             If m2(i) >= mimass / ch Then
                 istart = i - 1

@@ -284,10 +284,10 @@ Partial Public Class Form1
         Next k
         'find start and stop positions for evaluation
         'start
+        istart = nm2
         For i = 1 To nm2
             ' Assumes m2 is ascending from index 1. Starts one peak below the first at or above
-            ' the monoisotopic m/z. If none qualifies, istart keeps its value from the previous
-            ' call.
+            ' the monoisotopic m/z. If none qualifies, istart stays at the list's last peak.
             If m2(i) >= mimass / ch Then
                 istart = i - 1
                 Exit For

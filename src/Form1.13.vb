@@ -242,9 +242,10 @@ Partial Public Class Form1
             mpatt(k) = (mimass + (k - 1) * 1.0063) / ch
         Next
 
+        istart = nm3
         For i = 1 To nm3
-            ' If no measured peak reaches the monoisotopic m/z, istart keeps its value from the
-            ' previous call.
+            ' If no measured peak reaches the monoisotopic m/z, istart stays at the list's last
+            ' peak.
             If m3(i) >= mimass / ch Then istart = i - 1 : Exit For
         Next
         istop = nm3

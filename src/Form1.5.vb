@@ -367,6 +367,7 @@ Partial Public Class Form1
             mpatt(k) = ((mimass + (k - 1) * 1.0063)) / (ch)
         Next k
 
+        istart = nm1
         For i = 1 To nm1
             If m1(i) >= mimass / ch Then
                 ' Starting one point below the monoisotopic m/z keeps a measured point just under

@@ -322,6 +322,7 @@ Partial Public Class Form1
             ' charge. For example, mimass 1000, ch 2 and k 3 give 501.0063.
             mpatt(k) = (mimass + (k - 1) * 1.0063) / ch
         Next
+        istart = nm1
         For i = 1 To nm1
             ' The scans assume m1 is sorted by ascending mass. They keep one extra peak beyond
             ' each end of the pattern.

@@ -230,8 +230,9 @@ Partial Public Class Form1
             mpatt(k) = (mimass + (k - 1) * 1.0063) / ch
         Next
 
-        ' The window search assumes m1 is ascending. If nothing qualifies, istart keeps its earlier
-        ' value; istop ends at the list's last peak at most.
+        ' The window search assumes m1 is ascending. If nothing qualifies, istart and istop are the
+        ' list's last peak.
+        istart = nm1
         For i = 1 To nm1
             If m1(i) >= mimass / ch Then istart = i - 1 : Exit For
         Next

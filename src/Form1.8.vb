@@ -182,8 +182,9 @@ Partial Public Class Form1
             mpatt(k) = (mimass + (k - 1) * 1.0063) / ch
         Next
         ' Assumes m1 is ascending. istart is one point before the first point at or above the
-        ' monoisotopic m/z, so it can be 0. If no point qualifies, istart keeps its value from the
-        ' previous call; istop ends at the list's last point at most.
+        ' monoisotopic m/z, so it can be 0. If no point qualifies, istart is the list's last point;
+        ' istop ends at the list's last point at most.
+        istart = nm1
         For i = 1 To nm1
             If m1(i) >= mimass / ch Then
                 istart = i - 1

@@ -113,6 +113,14 @@ Public Class HdxTests
         f.NumericUpDown1.Value = 3
         f.Button8.PerformClick()
         Assert.Equal({"1.0000  3"}, f.ListBox7.Items.Cast(Of String)())
+        ' List 1 ending with the c5 monoisotopic peak measured 0.005 low: no peak reaches the
+        ' pattern, and the scan takes the list's last peak.
+        Dim ending = Copy("list1.txt")
+        File.WriteAllLines(ending, File.ReadAllLines(ending).Take(2).Concat({"447.2146" & vbTab & "1000.0"}))
+        ClickOpen(f.Button2, ending)
+        SelectRow(f, "c 5 1+ ")
+        f.Button7.PerformClick()
+        Assert.Equal({2}, f.ListBox1.SelectedIndices.Cast(Of Integer)())
         f.Close()
     End Sub
 
