@@ -7,8 +7,10 @@ Partial Public Class Form1
         'Get current fragment from list 4
         line = ListBox4.SelectedItem
         sl = Split(line, " ")
-        ' Fields after the fifth are dropped. A line with four or fewer fields takes its fifth
-        ' field from TextBox2, and fewer than four fields fails on sl(3).
+        ' No selection splits into one empty field; a row needs type, length, charge and m/z.
+        If sl.Length < 4 Then MsgBox("Select fragment ion to add.") : Exit Sub
+        ' Fields after the fifth are dropped. A line with four fields takes its fifth field from
+        ' TextBox2.
         If sl.Length > 4 Then
             line = sl(0) & " " & sl(1) & " " & sl(2) & " " & sl(3) & " " & sl(4)
         Else
@@ -48,6 +50,7 @@ Partial Public Class Form1
         'Get current fragment from list 4
         line = ListBox4.SelectedItem
         sl = Split(line, " ")
+        If sl.Length < 3 Then MsgBox("Select fragment ion to add.") : Exit Sub
         ' Only the first three fields of the selected line are kept here. The first list keeps
         ' five.
         line = sl(0) & " " & sl(1) & " " & sl(2) & " " _

@@ -7,7 +7,7 @@ Public Class ErrorPathTests
     Sub NoFragmentSelected_LocateAddRemoveAndHdxLocatesShowMessage()
         Dim f = Predicted("list1.txt")
         Dim rows = f.ListBox4.Items.Cast(Of String)().ToList()
-        For Each button In {f.Button7, f.Button25, f.Button24, f.Button8, f.Button20}
+        For Each button In {f.Button7, f.Button25, f.Button24, f.Button8, f.Button20, f.Button9, f.Button12}
             Assert.True(ClickMessage(button), button.Name)
         Next
         Assert.Equal(rows, f.ListBox4.Items.Cast(Of String)())
@@ -15,6 +15,8 @@ Public Class ErrorPathTests
         Assert.Empty(f.ListBox1.SelectedItems)
         Assert.Empty(f.ListBox7.Items)
         Assert.Empty(f.ListBox8.Items)
+        Assert.Empty(f.ListBox5.Items)
+        Assert.Empty(f.ListBox6.Items)
         f.Close()
     End Sub
 
