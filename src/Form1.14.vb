@@ -82,15 +82,15 @@ Partial Public Class Form1
 
     Private Sub Load_Fragments(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         'Used to load a proteome file with fragments
-        ListBox4.Items.Clear()
-        ' The list is cleared before the dialog opens, so cancelling leaves it empty.
         Dim msg As OpenFileDialog = New OpenFileDialog()
         Dim result As DialogResult
         msg.InitialDirectory = CurDir()
         msg.Multiselect = False
         msg.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
         result = msg.ShowDialog
+        ' The list is cleared once a file is chosen, so cancelling keeps it.
         If result <> DialogResult.OK Then Exit Sub
+        ListBox4.Items.Clear()
         filename = msg.FileName
         ' Every file routine uses file number 1 and closes it before returning. A second routine
         ' cannot open a file while another still holds it.
@@ -106,7 +106,6 @@ Partial Public Class Form1
 
     Private Sub Load_Fragment_HDX(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
         'Used to load a HDX fragments file
-        ListBox5.Items.Clear()
         Dim msg As OpenFileDialog = New OpenFileDialog()
         Dim result As DialogResult
         msg.InitialDirectory = CurDir()
@@ -114,6 +113,7 @@ Partial Public Class Form1
         msg.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
         result = msg.ShowDialog
         If result <> DialogResult.OK Then Exit Sub
+        ListBox5.Items.Clear()
         filename = msg.FileName
         FileOpen(1, filename, OpenMode.Input)
         While Not EOF(1)
@@ -165,7 +165,6 @@ Partial Public Class Form1
 
     Private Sub Load_Fragment_HDX2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
         'Used to load a 2nd HDX fragment file
-        ListBox6.Items.Clear()
         Dim msg As OpenFileDialog = New OpenFileDialog()
         Dim result As DialogResult
         msg.InitialDirectory = CurDir()
@@ -173,6 +172,7 @@ Partial Public Class Form1
         msg.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
         result = msg.ShowDialog
         If result <> DialogResult.OK Then Exit Sub
+        ListBox6.Items.Clear()
         filename = msg.FileName
         FileOpen(1, filename, OpenMode.Input)
         While Not EOF(1)

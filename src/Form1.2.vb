@@ -190,9 +190,6 @@ Partial Public Class Form1
 
     Private Sub Load_Sequence(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
 
-        ' The box is cleared before the dialog opens, so cancelling leaves the sequence empty.
-        TextBox1.Clear()
-
         Dim fd As OpenFileDialog = New OpenFileDialog()
 
         fd.InitialDirectory = CurDir()
@@ -200,7 +197,9 @@ Partial Public Class Form1
         fd.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
 
 
+        ' The box is cleared once a file is chosen, so cancelling keeps the sequence.
         If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
+        TextBox1.Clear()
 
         filename = fd.FileName
 
@@ -234,14 +233,13 @@ Partial Public Class Form1
 
     Private Sub Load_MassList1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
 
-        ListBox1.Items.Clear()
-
         Dim fd As OpenFileDialog = New OpenFileDialog()
 
         fd.InitialDirectory = CurDir()
         fd.Multiselect = False
 
         If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
+        ListBox1.Items.Clear()
 
         filename1 = fd.FileName
 
@@ -281,12 +279,12 @@ Partial Public Class Form1
     Private Sub Load_MassList2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
 
 
-        ListBox2.Items.Clear()
         Dim fd As OpenFileDialog = New OpenFileDialog()
 
         fd.InitialDirectory = CurDir()
         fd.Multiselect = False
         If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
+        ListBox2.Items.Clear()
 
         filename2 = fd.FileName
 
@@ -316,12 +314,12 @@ Partial Public Class Form1
     End Sub
     Private Sub Load_MassList3(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button4.Click
 
-        ListBox3.Items.Clear()
         Dim fd As OpenFileDialog = New OpenFileDialog()
 
         fd.InitialDirectory = CurDir()
         fd.Multiselect = False
         If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
+        ListBox3.Items.Clear()
 
         filename3 = fd.FileName
 
