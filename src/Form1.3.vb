@@ -351,7 +351,7 @@ Partial Public Class Form1
                 drawms1()
                 drawms2()
                 drawms3()
-                rmbdy2 = e.Y
+                If lty2 < e.Y And e.Y < maxh + lty2 Then rmbdy2 = e.Y
                 If lty3 < e.Y And e.Y < maxh + lty3 Then rmbdy3 = e.Y
             End If
             If ltx < rmbux And rmbux < ltx + maxw And maxh + lty < rmbuy And rmbuy < maxh + lty + 30 Then
