@@ -361,6 +361,7 @@ Partial Public Class Form1
         ' A fresh bitmap is decoded from ms on each call, and the red lines are drawn onto that
         ' copy.
         bm = Image.FromStream(ms)
+        g.Dispose()
         g = Graphics.FromImage(bm)
 
         For k = p To q
@@ -374,7 +375,7 @@ Partial Public Class Form1
             g.DrawLine(Pens.Red, x1, y1, x2, y2)
         Next
 
-        pb.Image = bm
+        pb.Image.Dispose() : pb.Image = bm
 
     End Sub
 

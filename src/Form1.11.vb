@@ -301,6 +301,7 @@ Partial Public Class Form1
         ' Reloading the saved spectrum image on every call removes the red lines drawn by earlier
         ' calls.
         bm = Image.FromStream(ms)
+        g.Dispose()
         g = Graphics.FromImage(bm)
         For k = p To q
             x1 = ltx + Math.Round((mpatt(k) - mmin) * maxw / mr)
@@ -311,7 +312,7 @@ Partial Public Class Form1
             y2 = lty2 + maxh - intpatt(k) * maxh / maxint2z
             g.DrawLine(Pens.Red, x1, y1, x2, y2)
         Next
-        pb.Image = bm
+        pb.Image.Dispose() : pb.Image = bm
 
     End Sub
 

@@ -368,6 +368,7 @@ Partial Public Class Form1
         ' Reloading the base image from ms drops the red lines from the previous call. Drawing on
         ' the old bitmap would stack them.
         bm = Bitmap.FromStream(ms)                               'load original image back into memory
+        g.Dispose()
         g = Graphics.FromImage(bm)                               'same is also true for with graphics function
         For k = p To q                                          'draw a line for each peak in isotope pattern
             ' Linear map of the window mmin to mmin + mr onto maxw pixels. For example, mmin 400,
@@ -381,7 +382,7 @@ Partial Public Class Form1
             y2 = lty2 + maxh - intpatt(k) * maxh / maxint2z
             g.DrawLine(Pens.Red, x1, y1, x2, y2)
         Next
-        pb.Image = bm
+        pb.Image.Dispose() : pb.Image = bm
 
     End Sub
 

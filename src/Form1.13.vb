@@ -312,6 +312,7 @@ Partial Public Class Form1
         g.Clear(BackColor)
         ' The spectrum image is reloaded from ms so red sticks from an earlier call are not kept.
         bm = Bitmap.FromStream(ms)
+        g.Dispose()
         g = Graphics.FromImage(bm)
 
 
@@ -323,7 +324,7 @@ Partial Public Class Form1
             y2 = lty3 + maxh - intpatt(k) * maxh / maxint3z
             g.DrawLine(Pens.Red, x1, y1, x2, y2)
         Next
-        pb.Image = bm
+        pb.Image.Dispose() : pb.Image = bm
     End Sub
 
     ''' <summary>
