@@ -66,14 +66,14 @@ Partial Public Class Form1
     End Sub
 
     Public Sub Recalculate_R21()
-        Dim r2e1, r2obs1, r2av1, cpatmax As Double
-        Dim nop, nmatch As Integer
+        Dim sumRes, sumTot, avInt, maxInt As Double
+        Dim n, nMatch As Integer
         Dim mlist(), Ilist() As Double
 
-        nop = ListBox1.SelectedItems.Count
-        ReDim mlist(nop), Ilist(nop)
+        n = ListBox1.SelectedItems.Count
+        ReDim mlist(n), Ilist(n)
 
-        For i = 0 To nop - 1
+        For i = 0 To n - 1
             sl = Split(ListBox1.SelectedItems(i), " ")
             mlist(i) = Val(sl(0))
             Ilist(i) = Val(sl(1))
@@ -83,14 +83,14 @@ Partial Public Class Form1
         ' Only peaks within mt of a pattern mass from p to q, with pattern intensity above
         ' intcutoff, count. A peak near two pattern masses counts twice.
         For k = p To q
-            For i = 0 To nop - 1
+            For i = 0 To n - 1
                 If Math.Abs(mpatt(k) - mlist(i)) < mt Then
                     If cpatt(k) > intcutoff Then
-                        If Ilist(i) > cpatmax Then
-                            cpatmax = Ilist(i)
+                        If Ilist(i) > maxInt Then
+                            maxInt = Ilist(i)
                         End If
-                        r2av1 += Ilist(i)
-                        nmatch += 1
+                        avInt += Ilist(i)
+                        nMatch += 1
                     End If
                 End If
             Next
@@ -98,14 +98,14 @@ Partial Public Class Form1
 
         ' Mean of the normalised matched intensities, divided by the matched peaks as in
         ' Locate_Fragment. Example: peaks 50 and 100 matched gives 150 / 2 / 100 = 0.75.
-        r2av1 = r2av1 / nmatch / cpatmax
+        avInt = avInt / nMatch / maxInt
 
         For k = p To q
-            For i = 0 To nop - 1
+            For i = 0 To n - 1
                 If Math.Abs(mpatt(k) - mlist(i)) < mt Then
                     If cpatt(k) > intcutoff Then
-                        r2e1 += (Ilist(i) / cpatmax - cpatt(k)) ^ 2
-                        r2obs1 += (Ilist(i) / cpatmax - r2av1) ^ 2
+                        sumRes += (Ilist(i) / maxInt - cpatt(k)) ^ 2
+                        sumTot += (Ilist(i) / maxInt - avInt) ^ 2
                     End If
                 End If
             Next
@@ -113,7 +113,7 @@ Partial Public Class Form1
 
         ' One minus residual over total squares. Example: pattern 0.5 and 1.0 against normalised
         ' 0.5 and 1.0 gives 1 - 0 / 0.125 = 1.0000.
-        Dim r21 As Double = 1 - r2e1 / r2obs1
+        r21 = 1 - sumRes / sumTot
         TextBox2.Text = Format(r21, "0.0000")
     End Sub
 End Class

@@ -241,8 +241,8 @@ Partial Public Class Form1
             If mpatt(q) < m1(i) Then istop = i + 1 : Exit For
         Next
 
-        Dim int1mtch As Double
-        Dim intmatch As Integer
+        Dim sumInt As Double
+        Dim nMatch As Integer
         int1mmax = 0
 
         For k = p To q
@@ -252,8 +252,8 @@ Partial Public Class Form1
                 If Math.Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
                         If int1(i) > int1mmax Then int1mmax = int1(i)
-                        int1mtch += int1(i)
-                        intmatch += 1
+                        sumInt += int1(i)
+                        nMatch += 1
                         ' ListBox1 is 0-based while m1 is 1-based.
                         ListBox1.SetSelected(i - 1, True)
                     End If
@@ -261,24 +261,24 @@ Partial Public Class Form1
             Next
         Next
 
-        Dim intmatch2, sum2, rsq, sum3 As Double
+        Dim avInt, sumTot, r2, sumRes As Double
         ' Mean matched intensity relative to the tallest match, e.g. 80, 100 and 40 give 220/3/100
-        ' = 0.733. With no match this is 0/0 = NaN, and rsq becomes NaN too.
-        intmatch2 = int1mtch / intmatch / int1mmax
+        ' = 0.733. With no match this is 0/0 = NaN, and r2 becomes NaN too.
+        avInt = sumInt / nMatch / int1mmax
 
         For k = p To q
             For i = istart To istop
                 If Math.Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
-                        sum3 += (int1(i) / int1mmax - cpatt(k)) ^ 2
-                        sum2 += (int1(i) / int1mmax - intmatch2) ^ 2
+                        sumRes += (int1(i) / int1mmax - cpatt(k)) ^ 2
+                        sumTot += (int1(i) / int1mmax - avInt) ^ 2
                     End If
                 End If
             Next
         Next
         ' R² = 1 - SSres/SStot, taken over the normalized matched intensities.
-        rsq = 1 - sum3 / sum2
-        TextBox2.Text = Format(rsq, "0.0000")
+        r2 = 1 - sumRes / sumTot
+        TextBox2.Text = Format(r2, "0.0000")
 
         For k = p To q
             intpatt(k) = cpatt(k) * int1mmax

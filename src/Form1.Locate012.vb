@@ -313,13 +313,13 @@ Partial Public Class Form1
 
     Function fp(ByVal xc1 As Double, ByVal xc2 As Double) As Double
 
-        Dim sum1 As Double
-        Dim sum2 As Double
+        Dim sumInt As Double
+        Dim sumRes As Double
 
-        Dim av1 As Double
-        Dim av2 As Double
+        Dim avInt As Double
+        Dim sumTot As Double
 
-        Dim ar As Integer
+        Dim nMatch As Integer
 
         c0 = 1 - xc1 - xc2
         ' Cleared on every call because the contributions below are added with +=.
@@ -393,24 +393,24 @@ Partial Public Class Form1
                 If Math.Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
                         If int1(i) > int1mmax Then int1mmax = int1(i)
-                        sum1 += int1(i)
-                        ar += 1
+                        sumInt += int1(i)
+                        nMatch += 1
                         ' m1 is indexed from 1, while ListBox1 items are zero-based.
                         ListBox1.SetSelected(i - 1, True)
                     End If
                 End If
             Next i
         Next k
-        ' av1 is the mean matched intensity, scaled to the largest matched intensity.
-        av1 = sum1 / ar / int1mmax
+        ' avInt is the mean matched intensity, scaled to the largest matched intensity.
+        avInt = sumInt / nMatch / int1mmax
 
 
         For k = p To q
             For i = istart To istop
                 If Math.Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
-                        sum2 += (((int1(i) / int1mmax) - cpatt(k)) ^ 2)
-                        av2 += (((int1(i) / int1mmax) - av1) ^ 2)
+                        sumRes += (((int1(i) / int1mmax) - cpatt(k)) ^ 2)
+                        sumTot += (((int1(i) / int1mmax) - avInt) ^ 2)
                     End If
                 End If
             Next i
@@ -419,7 +419,7 @@ Partial Public Class Form1
         Dim r2 As Double
         ' R² = 1 - SSres / SStot over the matched points. Measured values are scaled to int1mmax
         ' and theory to its own maximum. fp returns 1 - R², so the search minimises it.
-        r2 = 1 - (sum2 / av2)
+        r2 = 1 - (sumRes / sumTot)
         TextBox2.Text = Format(r2, "0.0000")
         fp = 1 - r2
 

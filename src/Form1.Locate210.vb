@@ -245,7 +245,7 @@ Partial Public Class Form1
                 End If
                 c2 = a2
             Loop
-            ' fm returns er/er0, so a round ends once the fit explains over 99% of the variance.
+            ' fm returns sumRes/sumTot, so a round ends once the fit explains over 99% of the variance.
             ' This call also leaves cpatt, mpatt, int1mmax and TextBox2 set for the final c1 and
             ' c2, which the overlay below draws.
             If fm(c1, c2) < 0.01 Then Exit For 'if squared deviation is less than 1%, then stop the loop
@@ -284,9 +284,9 @@ Partial Public Class Form1
     '**********************************************************************************************************************************************************************
     Function fm(ByVal xc1 As Double, ByVal xc2 As Double) As Double
         'Return squared deviation between experimental and computed relative intensities
-        Dim er, er0, sa As Double
-        Dim na As Integer
-        Dim ao, tal As Double
+        Dim sumRes, sumTot, sumInt As Double
+        Dim nMatch As Integer
+        Dim avInt, r2 As Double
         c0 = 1 - xc1 - xc2
         ' Cleared on every call because the contributions below are added with +=.
         ReDim cpatt210(q)
@@ -346,8 +346,8 @@ Partial Public Class Form1
                 If Math.Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
                         If int1(i) > int1mmax Then int1mmax = int1(i)
-                        sa += int1(i)
-                        na += 1
+                        sumInt += int1(i)
+                        nMatch += 1
                         ListBox1.SetSelected(i - 1, True)
                     End If
                 End If
@@ -355,22 +355,22 @@ Partial Public Class Form1
         Next
         ' This needs at least one matched peak. With none, na and int1mmax are zero and the score
         ' is not a number.
-        ao = sa / na / int1mmax 'the same weighting factors for all peaks
+        avInt = sumInt / nMatch / int1mmax 'the same weighting factors for all peaks
         For k = p To q
             For i = istart To istop
                 If Math.Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
-                        er += (int1(i) / int1mmax - cpatt(k)) ^ 2
-                        er0 += (int1(i) / int1mmax - ao) ^ 2
+                        sumRes += (int1(i) / int1mmax - cpatt(k)) ^ 2
+                        sumTot += (int1(i) / int1mmax - avInt) ^ 2
                     End If
                 End If
             Next
         Next
-        ' tal is the coefficient of determination over matched peaks: 1 minus the residual squared
+        ' r2 is the coefficient of determination over matched peaks: 1 minus the residual squared
         ' deviation divided by the squared deviation from their mean.
-        tal = 1 - er / er0
-        TextBox2.Text = Format(tal, "0.0000")
-        Return 1 - tal
+        r2 = 1 - sumRes / sumTot
+        TextBox2.Text = Format(r2, "0.0000")
+        Return 1 - r2
     End Function
 
 End Class

@@ -10,8 +10,8 @@ Partial Public Class Form1
     ''' item, as Locate_All_Fragments ensures.
     ''' </summary>
     Sub Locate_Fragment_Auto()
-        Dim patt_int, aat, aivi As Double
-        Dim avi As Integer
+        Dim maxInt, sumInt, avInt As Double
+        Dim nMatch As Integer
         mt = Val(ComboBox6.Text)
         intcutoff = Val(ComboBox10.Text) / 100
         line = ""
@@ -204,17 +204,17 @@ Partial Public Class Form1
             For i = istart To istop
                 If Abs(mpatt(k) - m1(i)) < mt Then
                     If cpatt(k) > intcutoff Then
-                        If int1(i) > patt_int Then patt_int = int1(i)
-                        aat += int1(i)
-                        avi += 1
+                        If int1(i) > maxInt Then maxInt = int1(i)
+                        sumInt += int1(i)
+                        nMatch += 1
                     End If
                 End If
             Next i
         Next k
-        ' With no matched point avi is 0, so aivi and r2 become NaN and the fragment is neither
+        ' With no matched point nMatch is 0, so avInt and r2 become NaN and the fragment is neither
         ' scored above the cutoff nor drawn.
-        aivi = aat / avi / patt_int
-        Dim sum1, sum2 As Double
+        avInt = sumInt / nMatch / maxInt
+        Dim sumRes, sumTot As Double
         For k = p To q
             For i = istart To istop
                 If Abs(mpatt(k) - m1(i)) < mt Then
@@ -222,14 +222,14 @@ Partial Public Class Form1
                         ' Intensities are normalised to the strongest matched point and compared
                         ' with cpatt; r2 is 1 minus residual over total sum of squares about the
                         ' mean.
-                        sum1 += (int1(i) / patt_int - cpatt(k)) ^ 2
-                        sum2 += (int1(i) / patt_int - aivi) ^ 2
+                        sumRes += (int1(i) / maxInt - cpatt(k)) ^ 2
+                        sumTot += (int1(i) / maxInt - avInt) ^ 2
                     End If
                 End If
             Next i
         Next k
         Dim r2 As Double
-        r2 = 1 - sum1 / sum2
+        r2 = 1 - sumRes / sumTot
         TextBox2.Text = Format(r2, "0.0000")
         ' r2cutoff is set only by Locate_All_Fragments, so a direct call uses whatever value it
         ' last held.
@@ -239,9 +239,9 @@ Partial Public Class Form1
             line = sl(0) & " " & sl(1) & " " & sl(2) & " " & sl(3)
             ListBox4.Items.Item(i1 - 1) = line & " " & Format(r2, "0.0000")
             For k = p To q
-                ' Sticks are scaled by patt_int, so a cpatt of 1 reaches the height of the
+                ' Sticks are scaled by maxInt, so a cpatt of 1 reaches the height of the
                 ' strongest matched point.
-                intpatt(k) = cpatt(k) * patt_int
+                intpatt(k) = cpatt(k) * maxInt
             Next
             For k = p To q
                 ' m/z maps linearly to pixels from ltx; heights rise from the baseline lty+maxh,
@@ -253,7 +253,7 @@ Partial Public Class Form1
                 g.DrawLine(Pens.Red, x1, y1, x2, y2)
             Next
             x2 = ltx + Math.Round((Val(sl(3)) - mmin) * maxw / mr)
-            y2 = lty + maxh - patt_int * maxh / maxint1z
+            y2 = lty + maxh - maxInt * maxh / maxint1z
             drs = Trim(sl(3))
             pp = InStr(drs, ".")
             ' Cuts to two decimals by text, not by rounding: "1234.5678" becomes "1234.56".

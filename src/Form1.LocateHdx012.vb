@@ -299,9 +299,9 @@ Partial Public Class Form1
             End If
         Next
 
-        Dim intg, e, intgcomb, r2 As Double
-        Dim npeak As Integer
-        Dim ssres, sstot As Double
+        Dim maxInt, sumPatt, sumInt, avInt As Double
+        Dim nMatch As Integer
+        Dim sumRes, sumTot As Double
         For k = p To q
 
             For i = istart To istop
@@ -309,9 +309,9 @@ Partial Public Class Form1
 
                     If cpatt(k) > intcutoff Then
 
-                        If int2(i) > intg Then intg = int2(i)
-                        intgcomb = intgcomb + int2(i)
-                        npeak = npeak + 1
+                        If int2(i) > maxInt Then maxInt = int2(i)
+                        sumInt = sumInt + int2(i)
+                        nMatch = nMatch + 1
 
 
                         ' ListBox indices start at 0 and m2 starts at 1. The selection was cleared
@@ -324,38 +324,38 @@ Partial Public Class Form1
             Next
         Next
 
-        ' r2 is the mean matched intensity relative to the strongest match. For 50, 100 and 30
-        ' this is 180 / 3 / 100 = 0.6. With no match, npeak and intg are 0 and the Double
+        ' avInt is the mean matched intensity relative to the strongest match. For 50, 100 and 30
+        ' this is 180 / 3 / 100 = 0.6. With no match, nMatch and maxInt are 0 and the Double
         ' divisions give NaN.
-        r2 = intgcomb / npeak / intg
+        avInt = sumInt / nMatch / maxInt
         For k = p To q
             For i = istart To istop
                 If Math.Abs(mpatt(k) - m2(i)) < mt2 Then
                     If cpatt(k) > intcutoff Then
 
-                        ssres = ssres + ((int2(i) / intg) - cpatt(k)) ^ 2
-                        sstot = sstot + ((int2(i) / intg) - r2) ^ 2
+                        sumRes = sumRes + ((int2(i) / maxInt) - cpatt(k)) ^ 2
+                        sumTot = sumTot + ((int2(i) / maxInt) - avInt) ^ 2
 
                     End If
                 End If
             Next
         Next
 
-        ' This is 1 when every matched peak, scaled to intg, equals the normalised model. A peak
+        ' This is 1 when every matched peak, scaled to maxInt, equals the normalised model. A peak
         ' within tolerance of two pattern positions counts twice.
-        r22 = 1 - ssres / sstot
+        r22 = 1 - sumRes / sumTot
 
         ListBox7.Items.Add(Format(r22, "0.0000") + " " + Str(NumericUpDown1.Value + NumericUpDown3.Value))
         ListBox7.TopIndex = ListBox7.Items.Count - 1
 
-        Dim s As Double
+        Dim sumMass As Double
         For k = p To q
             ' The model is scaled so that its top peak equals the strongest matched peak.
-            intpatt(k) = cpatt(k) * intg
-            s = s + mpatt(k) * cpatt(k)
-            e = e + cpatt(k)
+            intpatt(k) = cpatt(k) * maxInt
+            sumMass = sumMass + mpatt(k) * cpatt(k)
+            sumPatt = sumPatt + cpatt(k)
         Next
-        mpattav = s / e
+        mpattav = sumMass / sumPatt
 
         g.Clear(BackColor)
         ' A fresh bitmap is decoded from ms on each call, and the red lines are drawn onto that

@@ -32,45 +32,44 @@ Partial Public Class Form1
     ''' theoretical pattern, using only pattern peaks within mt2 and above intcutoff.
     ''' </summary>
     Public Sub Recalculate_R22()
-        Dim c2, c3, rav, rmax As Double
-        Dim nmatch As Integer
+        Dim sumRes, sumTot, avInt, maxInt As Double
+        Dim nMatch As Integer
         Dim n As Integer = ListBox2.SelectedItems.Count
-        Dim r1(n), r2(n) As Double
+        Dim mlist(n), Ilist(n) As Double
         For i = 0 To n - 1
             sl = Split(ListBox2.SelectedItems(i))
-            r1(i) = Val(sl(0))
-            r2(i) = Val(sl(1))
+            mlist(i) = Val(sl(0))
+            Ilist(i) = Val(sl(1))
         Next
         For k = p To q
             For i = 0 To n - 1
-                If Abs(mpatt(k) - r1(i)) < mt2 Then
+                If Abs(mpatt(k) - mlist(i)) < mt2 Then
                     If cpatt(k) > intcutoff Then
-                        If r2(i) > rmax Then rmax = r2(i)
-                        rav += r2(i)
-                        nmatch += 1
+                        If Ilist(i) > maxInt Then maxInt = Ilist(i)
+                        avInt += Ilist(i)
+                        nMatch += 1
                     End If
                 End If
             Next
         Next
-        ' The mean is divided by nmatch, the count of matched peaks as in the locate, then by
-        ' rmax. This puts it on the same 0-1 scale as r2/rmax. For example, peaks of 50 and 100
+        ' The mean is divided by nMatch, the count of matched peaks as in the locate, then by
+        ' maxInt. This puts it on the same 0-1 scale as Ilist/maxInt. For example, peaks of 50 and 100
         ' become 0.5 and 1.0.
-        rav /= nmatch
-        rav /= rmax
+        avInt /= nMatch
+        avInt /= maxInt
         For k = p To q
             For i = 0 To n - 1
-                If Abs(mpatt(k) - r1(i)) < mt2 Then
+                If Abs(mpatt(k) - mlist(i)) < mt2 Then
                     If cpatt(k) > intcutoff Then
-                        c2 += (((r2(i) / rmax) - cpatt(k)) ^ 2)
-                        c3 += (((r2(i) / rmax) - rav) ^ 2)
+                        sumRes += (((Ilist(i) / maxInt) - cpatt(k)) ^ 2)
+                        sumTot += (((Ilist(i) / maxInt) - avInt) ^ 2)
                     End If
                 End If
             Next
         Next
-        Dim rr As Double = 1 - c2 / c3
-        ListBox7.Items.Add(Format(rr, "0.0000") + " " + Str(NumericUpDown1.Value))
+        r22 = 1 - sumRes / sumTot
+        ListBox7.Items.Add(Format(r22, "0.0000") + " " + Str(NumericUpDown1.Value))
         ListBox7.TopIndex = ListBox7.Items.Count - 1
-        r22 = rr
     End Sub
 
     Public Sub Locate_Fragment_HDX2()
@@ -256,17 +255,17 @@ Partial Public Class Form1
 
         'R23 Calculation
 
-        Dim c2, c3, inavp As Double
-        Dim inmax As Double
-        Dim pn As Integer
+        Dim sumRes, sumTot, avInt As Double
+        Dim maxInt As Double
+        Dim nMatch As Integer
 
         For k = p To q
             For i = istart To istop
                 If Abs(mpatt(k) - m3(i)) < mt3 Then
                     If cpatt(k) > intcutoff Then
-                        If int3(i) > inmax Then inmax = int3(i) 'maximum intensity
-                        inavp += int3(i) ' averaged intensity
-                        pn += 1 'number of matched peaks
+                        If int3(i) > maxInt Then maxInt = int3(i) 'maximum intensity
+                        avInt += int3(i) ' averaged intensity
+                        nMatch += 1 'number of matched peaks
                         ' ListBox3 row i-1 must show m3(i), so both must be in the same order. A
                         ' peak near two pattern masses is counted once for each.
                         ListBox3.SetSelected(i - 1, True)
@@ -274,17 +273,17 @@ Partial Public Class Form1
                 End If
             Next
         Next
-        ' With no matched peaks pn is 0, and Double division gives NaN, which carries into r23.
-        inavp /= pn
-        inavp /= inmax
+        ' With no matched peaks nMatch is 0, and Double division gives NaN, which carries into r23.
+        avInt /= nMatch
+        avInt /= maxInt
 
         'R23 denominator components
         For k = p To q
             For i = istart To istop
                 If Abs(mpatt(k) - m3(i)) < mt3 Then
                     If cpatt(k) > intcutoff Then
-                        c2 += (((int3(i) / inmax) - cpatt(k)) ^ 2)
-                        c3 += (((int3(i) / inmax) - inavp) ^ 2)
+                        sumRes += (((int3(i) / maxInt) - cpatt(k)) ^ 2)
+                        sumTot += (((int3(i) / maxInt) - avInt) ^ 2)
                     End If
                 End If
             Next
@@ -292,22 +291,22 @@ Partial Public Class Form1
 
         ' A value of 1 means a perfect fit. The value falls below 0 when the fit is worse than the
         ' mean.
-        r23 = 1 - (c2 / c3)
+        r23 = 1 - (sumRes / sumTot)
         ListBox8.Items.Add(Format(r23, "0.0000") + " " + Str(NumericUpDown2.Value + NumericUpDown4.Value))
         ListBox8.TopIndex = ListBox8.Items.Count - 1
 
-        Dim mpattav2, cpattsum As Double
+        Dim sumMass, sumPatt As Double
 
 
         For k = p To q
             ' The pattern is scaled to the tallest matched peak so the drawn sticks line up with
             ' the spectrum.
-            intpatt(k) = cpatt(k) * inmax
-            mpattav2 += mpatt(k) * cpatt(k)
-            cpattsum += cpatt(k)
+            intpatt(k) = cpatt(k) * maxInt
+            sumMass += mpatt(k) * cpatt(k)
+            sumPatt += cpatt(k)
         Next
         ' For example, masses 500 and 500.5 with weights 1 and 0.5 give 750.25/1.5 = 500.1667.
-        mpattav = mpattav2 / cpattsum
+        mpattav = sumMass / sumPatt
 
         g.Clear(BackColor)
         ' The spectrum image is reloaded from ms so red sticks from an earlier call are not kept.
@@ -331,41 +330,40 @@ Partial Public Class Form1
     ''' Same fit as Recalculate_R22, using the ListBox3 selection and the mt3 tolerance.
     ''' </summary>
     Public Sub Recalculate_R23()
-        Dim c2, c3, rav, rmax As Double
-        Dim nmatch As Integer
+        Dim sumRes, sumTot, avInt, maxInt As Double
+        Dim nMatch As Integer
         Dim n As Integer = ListBox3.SelectedItems.Count
-        Dim r1(n), r2(n) As Double
+        Dim mlist(n), Ilist(n) As Double
         For i = 0 To n - 1
             sl = Split(ListBox3.SelectedItems(i))
-            r1(i) = Val(sl(0))
-            r2(i) = Val(sl(1))
+            mlist(i) = Val(sl(0))
+            Ilist(i) = Val(sl(1))
         Next
         For k = p To q
             For i = 0 To n - 1
-                If Abs(mpatt(k) - r1(i)) < mt3 Then
+                If Abs(mpatt(k) - mlist(i)) < mt3 Then
                     If cpatt(k) > intcutoff Then
-                        If r2(i) > rmax Then rmax = r2(i)
-                        rav += r2(i)
-                        nmatch += 1
+                        If Ilist(i) > maxInt Then maxInt = Ilist(i)
+                        avInt += Ilist(i)
+                        nMatch += 1
                     End If
                 End If
             Next
         Next
-        rav /= nmatch
-        rav /= rmax
+        avInt /= nMatch
+        avInt /= maxInt
         For k = p To q
             For i = 0 To n - 1
-                If Abs(mpatt(k) - r1(i)) < mt3 Then
+                If Abs(mpatt(k) - mlist(i)) < mt3 Then
                     If cpatt(k) > intcutoff Then
-                        c2 += (((r2(i) / rmax) - cpatt(k)) ^ 2)
-                        c3 += (((r2(i) / rmax) - rav) ^ 2)
+                        sumRes += (((Ilist(i) / maxInt) - cpatt(k)) ^ 2)
+                        sumTot += (((Ilist(i) / maxInt) - avInt) ^ 2)
                     End If
                 End If
             Next
         Next
-        Dim rr As Double = 1 - c2 / c3
-        ListBox8.Items.Add(Format(rr, "0.0000") + " " + Str(NumericUpDown2.Value))
+        r23 = 1 - sumRes / sumTot
+        ListBox8.Items.Add(Format(r23, "0.0000") + " " + Str(NumericUpDown2.Value))
         ListBox8.TopIndex = ListBox8.Items.Count - 1
-        r23 = rr
     End Sub
 End Class

@@ -253,14 +253,14 @@ Partial Public Class Form1
             End If
         Next
 
-        Dim count As Integer, maxint, sumint As Double
+        Dim nMatch As Integer, maxInt, sumInt As Double
         For k = p To q
             For i = istart To istop
                 If Math.Abs(mpatt(k) - m2(i)) < mt2 Then  '   best match based on mass tolerance
                     If cpatt(k) > intcutoff Then
-                        If int2(i) > maxint Then maxint = int2(i)
-                        sumint = sumint + int2(i)
-                        count = count + 1
+                        If int2(i) > maxInt Then maxInt = int2(i)
+                        sumInt = sumInt + int2(i)
+                        nMatch = nMatch + 1
                         ' m2 starts at index 1, while the list box starts at 0.
                         ListBox2.SetSelected(i - 1, True)
                     End If
@@ -268,21 +268,21 @@ Partial Public Class Form1
 
             Next
         Next
-        Dim sumss1, sumss2, mrr, sum2, mpsum As Double
-        mrr = sumint / count / maxint
+        Dim sumRes, sumTot, avInt, sumPatt, sumMass As Double
+        avInt = sumInt / nMatch / maxInt
         For k = p To q
             For i = istart To istop
                 If Math.Abs(mpatt(k) - m2(i)) < mt2 Then
                     If cpatt(k) > intcutoff Then
-                        sumss1 = sumss1 + (int2(i) / maxint - cpatt(k)) ^ 2
-                        sumss2 = sumss2 + (int2(i) / maxint - mrr) ^ 2
+                        sumRes = sumRes + (int2(i) / maxInt - cpatt(k)) ^ 2
+                        sumTot = sumTot + (int2(i) / maxInt - avInt) ^ 2
                     End If
                 End If
             Next
         Next
         ' This is R² = 1 - SSres/SStot. Measured intensities are scaled so the strongest matched
         ' peak is 1, the same scale as the normalized pattern.
-        r22 = 1 - sumss1 / sumss2
+        r22 = 1 - sumRes / sumTot
         ' The label shows the total deuterium count from both spin boxes.
         ListBox7.Items.Add(Format(r22, "0.0000") + " " + Str(NumericUpDown1.Value + NumericUpDown3.Value))
         ListBox7.TopIndex = ListBox7.Items.Count - 1
@@ -290,12 +290,12 @@ Partial Public Class Form1
         For k = p To q
             ' The pattern is scaled to the strongest matched measured peak so it can be drawn on
             ' the same axis.
-            intpatt(k) = cpatt(k) * maxint
-            mpsum = mpsum + mpatt(k) * cpatt(k)
-            sum2 = sum2 + cpatt(k)
+            intpatt(k) = cpatt(k) * maxInt
+            sumMass = sumMass + mpatt(k) * cpatt(k)
+            sumPatt = sumPatt + cpatt(k)
         Next
         ' This is the intensity-weighted mean m/z of the predicted pattern.
-        mpattav = mpsum / sum2
+        mpattav = sumMass / sumPatt
 
         g.Clear(Me.BackColor)
         ' Reloading the saved spectrum image on every call removes the red lines drawn by earlier
