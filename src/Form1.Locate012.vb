@@ -210,7 +210,7 @@ Partial Public Class Form1
         c1 = 0
         c0 = 1 - c1 - c2
 
-        Dim er As Double = 0.001
+        Dim tol As Double = 0.001
         Dim golden As Double = 1.618
         ' Alternates up to four rounds: fit c1 with c2 held, then c2 with c1 held. Stops early
         ' once fp (1 - R²) is below 0.01, i.e. R² above 0.99.
@@ -225,7 +225,7 @@ Partial Public Class Form1
             probe2 = a1 + (upper1 - a1) / golden
             fit1 = fp(probe1, c2)
             fit2 = fp(probe2, c2)
-            Do While Math.Abs(upper1 - a1) > er
+            Do While Math.Abs(upper1 - a1) > tol
                 c += 1
                 If fit1 >= fit2 Then
                     a1 = probe1
@@ -240,7 +240,7 @@ Partial Public Class Form1
                     probe1 = a1 + (upper1 - a1) / (golden * golden)
                     fit1 = fp(probe1, c2)
                 End If
-                ' The lower end of the final bracket is taken, which is within er of the minimum.
+                ' The lower end of the final bracket is taken, which is within tol of the minimum.
                 c1 = a1
             Loop
 
@@ -250,7 +250,7 @@ Partial Public Class Form1
             probe2 = a2 + (upper2 - a2) / golden
             fit1 = fp(c1, probe1)
             fit2 = fp(c1, probe2)
-            Do While Math.Abs(upper2 - a2) > er
+            Do While Math.Abs(upper2 - a2) > tol
                 c += 1
                 If fit1 >= fit2 Then
                     a2 = probe1

@@ -182,66 +182,66 @@ Partial Public Class Form1
         q = qmax + 2
         ReDim cpatt210(q)
 
-        Dim f1i, f2i As Double
+        Dim fit1, fit2 As Double
         c2 = 0
         c1 = 0
         ' The fit starts from the pure A pattern.
         c0 = 1 - c1 - c2
         Dim tol As Double = 0.001
-        Dim gold As Double = 1.618
-        Dim nx, sx, x12, f12 As Double
+        Dim golden As Double = 1.618
+        Dim upper2, upper1, probe1, probe2 As Double
         For j = 1 To 4
             'optimize c1
             '3 point interval
-            sx = 1 - c2
+            upper1 = 1 - c2
             a1 = 0
             ' Golden-section points sit at 0.382 and 0.618 of the interval. The interval shrinks
             ' by 0.618 per step, so going from width 1 to tol takes about 15 steps of one new fm
             ' call each.
-            x12 = a1 + (sx - a1) / (gold * gold)
-            f12 = a1 + (sx - a1) / gold
-            f1i = fm(x12, c2) : f2i = fm(f12, c2)
+            probe1 = a1 + (upper1 - a1) / (golden * golden)
+            probe2 = a1 + (upper1 - a1) / golden
+            fit1 = fm(probe1, c2) : fit2 = fm(probe2, c2)
 
-            Do While Math.Abs(sx - a1) > tol
+            Do While Math.Abs(upper1 - a1) > tol
                 c += 1
-                If f1i >= f2i Then
-                    a1 = x12
-                    x12 = f12
-                    f1i = fm(f12, c2)
-                    f12 = a1 + (sx - a1) / gold
-                    f2i = fm(f12, c2)
+                If fit1 >= fit2 Then
+                    a1 = probe1
+                    probe1 = probe2
+                    fit1 = fm(probe2, c2)
+                    probe2 = a1 + (upper1 - a1) / golden
+                    fit2 = fm(probe2, c2)
                 Else
-                    sx = f12
-                    f12 = x12
-                    f2i = f1i
-                    x12 = a1 + (sx - a1) / (gold * gold)
-                    f1i = fm(x12, c2)
+                    upper1 = probe2
+                    probe2 = probe1
+                    fit2 = fit1
+                    probe1 = a1 + (upper1 - a1) / (golden * golden)
+                    fit1 = fm(probe1, c2)
                 End If
                 ' Keeps the lower end of the final bracket, within tol of the minimum.
                 c1 = a1
             Loop
-            nx = 1 - c1
+            upper2 = 1 - c1
             'optimize c2
             '3 point interval
             a2 = 0
-            x12 = a2 + (nx - a2) / (gold * gold)
-            f12 = a2 + (nx - a2) / gold
-            f1i = fm(c1, x12) : f2i = fm(c1, f12)
+            probe1 = a2 + (upper2 - a2) / (golden * golden)
+            probe2 = a2 + (upper2 - a2) / golden
+            fit1 = fm(c1, probe1) : fit2 = fm(c1, probe2)
 
-            Do While Math.Abs(nx - a2) > tol
+            Do While Math.Abs(upper2 - a2) > tol
                 c += 1
-                If f1i >= f2i Then
-                    a2 = x12
-                    x12 = f12
-                    f1i = fm(c1, f12)
-                    f12 = a2 + (nx - a2) / gold
-                    f2i = fm(c1, f12)
+                If fit1 >= fit2 Then
+                    a2 = probe1
+                    probe1 = probe2
+                    fit1 = fm(c1, probe2)
+                    probe2 = a2 + (upper2 - a2) / golden
+                    fit2 = fm(c1, probe2)
                 Else
-                    nx = f12
-                    f12 = x12
-                    f2i = f1i
-                    x12 = a2 + (nx - a2) / (gold * gold)
-                    f1i = fm(c1, x12)
+                    upper2 = probe2
+                    probe2 = probe1
+                    fit2 = fit1
+                    probe1 = a2 + (upper2 - a2) / (golden * golden)
+                    fit1 = fm(c1, probe1)
                 End If
                 c2 = a2
             Loop
