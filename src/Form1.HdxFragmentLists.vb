@@ -82,16 +82,14 @@ Partial Public Class Form1
 
     Private Sub Load_Fragments(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button6.Click
         'Used to load a proteome file with fragments
-        Dim msg As OpenFileDialog = New OpenFileDialog()
-        Dim result As DialogResult
-        msg.InitialDirectory = CurDir()
-        msg.Multiselect = False
-        msg.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
-        result = msg.ShowDialog
+        Dim fd As OpenFileDialog = New OpenFileDialog()
+        fd.InitialDirectory = CurDir()
+        fd.Multiselect = False
+        fd.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
         ' The list is cleared once a file is chosen, so cancelling keeps it.
-        If result <> DialogResult.OK Then Exit Sub
+        If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
         ListBox4.Items.Clear()
-        filename = msg.FileName
+        filename = fd.FileName
         ' Every file routine uses file number 1 and closes it before returning. A second routine
         ' cannot open a file while another still holds it.
         FileOpen(1, filename, OpenMode.Input)
@@ -106,15 +104,13 @@ Partial Public Class Form1
 
     Private Sub Load_Fragment_HDX(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button15.Click
         'Used to load a HDX fragments file
-        Dim msg As OpenFileDialog = New OpenFileDialog()
-        Dim result As DialogResult
-        msg.InitialDirectory = CurDir()
-        msg.Multiselect = False
-        msg.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
-        result = msg.ShowDialog
-        If result <> DialogResult.OK Then Exit Sub
+        Dim fd As OpenFileDialog = New OpenFileDialog()
+        fd.InitialDirectory = CurDir()
+        fd.Multiselect = False
+        fd.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
+        If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
         ListBox5.Items.Clear()
-        filename = msg.FileName
+        filename = fd.FileName
         FileOpen(1, filename, OpenMode.Input)
         While Not EOF(1)
             line = LineInput(1)
@@ -165,15 +161,13 @@ Partial Public Class Form1
 
     Private Sub Load_Fragment_HDX2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button16.Click
         'Used to load a 2nd HDX fragment file
-        Dim msg As OpenFileDialog = New OpenFileDialog()
-        Dim result As DialogResult
-        msg.InitialDirectory = CurDir()
-        msg.Multiselect = False
-        msg.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
-        result = msg.ShowDialog
-        If result <> DialogResult.OK Then Exit Sub
+        Dim fd As OpenFileDialog = New OpenFileDialog()
+        fd.InitialDirectory = CurDir()
+        fd.Multiselect = False
+        fd.Filter = "txt files (*.txt)|*.txt|All files (*.*)|*.*"
+        If fd.ShowDialog() <> DialogResult.OK Then Exit Sub
         ListBox6.Items.Clear()
-        filename = msg.FileName
+        filename = fd.FileName
         FileOpen(1, filename, OpenMode.Input)
         While Not EOF(1)
             line = LineInput(1)
