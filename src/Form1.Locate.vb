@@ -44,7 +44,7 @@ Partial Public Class Form1
         ListBox1.SelectedItems.Clear()
         ' Resets comp to zero so that each branch adds residue sums onto its own offsets in
         ' comp(1..5) = C, H, N, O, S. A type that matches no branch leaves comp all zero.
-        ReDim comp(7)
+        ReDim comp(natom)
 
         NumericUpDown3.Value = 0
 

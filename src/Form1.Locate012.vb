@@ -43,7 +43,7 @@ Partial Public Class Form1
         If ft = "x" Or ft = "y" Or ft = "z" Then TextBox1.Select(nf - fr, fr)
         ListBox1.SelectedItems.Clear()
 
-        ReDim comp(7)
+        ReDim comp(natom)
         NumericUpDown3.Value = 0
         If ft = "a" Then
             NumericUpDown1.Value = tepc1(fr) + ch - 1 - 3

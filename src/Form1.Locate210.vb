@@ -28,7 +28,7 @@ Partial Public Class Form1
         ListBox1.SelectedItems.Clear()
         ' ReDim zeroes every count, so each ion type starts only from its own end-group terms
         ' below.
-        ReDim comp(7) 'index: 1-->C, 2-->H, 3-->N, 4-->O, 5-->S
+        ReDim comp(natom) 'index: 1-->C, 2-->H, 3-->N, 4-->O, 5-->S
         NumericUpDown3.Value = 0
         If it1 = "a" Then
             NumericUpDown1.Value = tepc1(fr) + ch - 1 - 3

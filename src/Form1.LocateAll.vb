@@ -26,7 +26,7 @@ Partial Public Class Form1
         ch = Val(sl(2))
         ' Each ion type sets base offsets that the residue sums are added to; comp(2) also gets
         ' ch, so the charging hydrogens are already inside mimass.
-        ReDim comp(7)
+        ReDim comp(natom)
         If it = "a" Then
             comp(1) = -1
             comp(2) = ch

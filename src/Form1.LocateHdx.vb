@@ -41,7 +41,7 @@ Partial Public Class Form1
         ListBox2.SelectedItems.Clear()
         ' ReDim without Preserve zeroes all eight slots, and the type blocks below add onto them.
         ' Slots 1 to 5 are C, H, N, O and S.
-        ReDim comp(7)
+        ReDim comp(natom)
         pexp = 0
         If NumericUpDown3.Value > 0 Then
             pexp = 1                                          'number of protons to be added/substracted (manually input)

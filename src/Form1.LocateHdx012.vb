@@ -31,7 +31,7 @@ Partial Public Class Form1
         ListBox2.SelectedItems.Clear()
 
         ' ReDim zeroes comp, so elements not set by the ion type start from 0.
-        ReDim comp(7)
+        ReDim comp(natom)
         pexp = 0
         If NumericUpDown3.Value > 0 Then
 

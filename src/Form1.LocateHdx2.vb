@@ -97,7 +97,7 @@ Partial Public Class Form1
         ListBox3.SelectedItems.Clear()
         ' Slots 1-5 are C, H, N, O, S. Slot 6 is tep and slot 7 is pexp. If the type matches none
         ' of the letters below, every slot stays 0.
-        comp = New Integer(7) {}
+        ReDim comp(natom)
         pexp = 0
         ' Row 7 is used only when NumericUpDown4 is above zero. D2Ocont 90 with a value of 0.5
         ' gives 45 and 55.

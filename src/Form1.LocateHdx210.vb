@@ -18,7 +18,7 @@ Partial Public Class Form1
         abund(6, 2) = D2Ocont
         abund(6, 1) = 100 - abund(6, 2)
         line = ""
-        line = CStr(ListBox4.SelectedItem)
+        line = ListBox4.SelectedItem
         If line = "" Then
             MsgBox("Select fragment ion to locate.")
             Exit Sub
@@ -31,7 +31,7 @@ Partial Public Class Form1
         fr = Val(sl(1))
         ch = Val(sl(2))
         ListBox2.SelectedItems.Clear()
-        comp = New Integer(7) {}
+        ReDim comp(natom)
         pexp = 0
         If NumericUpDown3.Value > 0 Then
             pexp = 1

@@ -224,10 +224,10 @@ Partial Public Class Form1
     End Sub
 
     Public Sub dist()
-        Dim j As Object
+        Dim j As Integer
         mimass = 0
         ' Elements are indexed 1 to 7, so comp and mim need at least eight slots.
-        For i = 1 To 7
+        For i = 1 To natom
             mimass = mimass + comp(i) * mim(i)
         Next i
         p = 1 : q = 1 : prec = 0.0000001 : ReDim cpatt(q)
