@@ -1,6 +1,5 @@
 Imports System.Math
 Imports System.Data.OleDb
-Imports Excel = Microsoft.Office.Interop.Excel
 Imports cv = System.Runtime.InteropServices.Marshal
 Imports VB = Microsoft.VisualBasic
 
