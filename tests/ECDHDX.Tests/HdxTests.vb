@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-''' <summary>The jobs on the HDX mass lists 2 and 3 and their fragment lists.</summary>
+''' <summary>Tests of the HDX mass lists 2 and 3 and their fragment lists.</summary>
 Public Class HdxTests
 
     Private list2, list3 As String

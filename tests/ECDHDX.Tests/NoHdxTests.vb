@@ -1,7 +1,7 @@
 Imports System.IO
 Imports Xunit
 
-''' <summary>The jobs on the sequence, the fragment list and mass list 1 (no HDX).</summary>
+''' <summary>Tests of the sequence, the fragment list and mass list 1 (no HDX).</summary>
 Public Class NoHdxTests
 
     <Fact>
