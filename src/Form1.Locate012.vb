@@ -214,7 +214,7 @@ Partial Public Class Form1
         Dim golden As Double = 1.618
         ' Alternates up to four rounds: fit c1 with c2 held, then c2 with c1 held. Stops early
         ' once fp (1 - R²) is below 0.01, i.e. R² above 0.99.
-        For ita As Integer = 1 To 4
+        For j As Integer = 1 To 4
 
             upper1 = 1 - c2
             a1 = 0
@@ -269,7 +269,7 @@ Partial Public Class Form1
             Loop
 
             If fp(c1, c2) < 0.01 Then Exit For
-        Next ita
+        Next j
 
         ' The last fp call is always the end-of-round check with the final c1 and c2. So cpatt,
         ' mpatt, int1mmax and TextBox2 all describe the fitted mix drawn here.
