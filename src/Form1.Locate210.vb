@@ -245,9 +245,9 @@ Partial Public Class Form1
                 End If
                 c2 = a2
             Loop
-            ' fm returns sumRes/sumTot, so a round ends once the fit explains over 99% of the variance.
-            ' This call also leaves cpatt, mpatt, int1mmax and TextBox2 set for the final c1 and
-            ' c2, which the overlay below draws.
+            ' fm returns sumRes/sumTot, so a round ends once the fit explains over 99% of the
+            ' variance. This call also leaves cpatt, mpatt, int1mmax and TextBox2 set for the final
+            ' c1 and c2, which the overlay below draws.
             If fm(c1, c2) < 0.01 Then Exit For 'if squared deviation is less than 1%, then stop the loop
         Next
         'overlay red pattern on experimental spectrum

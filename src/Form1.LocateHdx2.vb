@@ -52,8 +52,8 @@ Partial Public Class Form1
             Next
         Next
         ' The mean is divided by nMatch, the count of matched peaks as in the locate, then by
-        ' maxInt. This puts it on the same 0-1 scale as Ilist/maxInt. For example, peaks of 50 and 100
-        ' become 0.5 and 1.0.
+        ' maxInt. This puts it on the same 0-1 scale as Ilist/maxInt. For example, peaks of 50
+        ' and 100 become 0.5 and 1.0.
         avInt /= nMatch
         avInt /= maxInt
         For k = p To q
